@@ -183,7 +183,6 @@ Partial Class frmUSB
         'NIC_SELECT_COMBO_BOX
         '
         Me.NIC_SELECT_COMBO_BOX.AccessibleName = ""
-        Me.NIC_SELECT_COMBO_BOX.DataBindings.Add(New System.Windows.Forms.Binding("TabIndex", My.MySettings.Default, "Network_card_selected", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         Me.NIC_SELECT_COMBO_BOX.FormattingEnabled = True
         Me.NIC_SELECT_COMBO_BOX.Location = New System.Drawing.Point(12, 26)
         Me.NIC_SELECT_COMBO_BOX.Name = "NIC_SELECT_COMBO_BOX"

@@ -247,7 +247,7 @@ Public Class frmUSB
         Dim value As String
         saved_nic_instance_name = My.Settings.Network_card_selected
         For Each value In NIC_instances
-            If value.Contains(saved_nic_instance_name) Then
+            If value = saved_nic_instance_name Then
                 Network_card_selected = True
                 NIC_SELECT_COMBO_BOX.SelectedItem = saved_nic_instance_name
             End If
@@ -351,7 +351,7 @@ Public Class frmUSB
     ''' </summary>
     Public Sub Network_NIC_Name()
         m_performanceCounterCategory = New PerformanceCounterCategory("Network Interface")
-        If Not m_performanceCounterCategory.InstanceExists(NIC_instances_name) Then
+        If Not m_performanceCounterCategory.GetInstanceNames().Contains(NIC_instances_name) Then
             Throw New ArgumentException("The specified instance doesn't exists")
         End If
         Network_performanceCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", NIC_instances_name)
