@@ -87,8 +87,8 @@ Partial Class frmUSB
         '
         'Performance_CPU_Counter
         '
-        Me.Performance_CPU_Counter.CategoryName = "Processeur"
-        Me.Performance_CPU_Counter.CounterName = "% temps processeur"
+        Me.Performance_CPU_Counter.CategoryName = "Processor"
+        Me.Performance_CPU_Counter.CounterName = "% Processor Time"
         Me.Performance_CPU_Counter.InstanceName = "_Total"
         '
         'Label1

@@ -78,6 +78,7 @@ Public Class frmUSB
             Set_LCD_Label()
             timer1.Interval = 1000
             timer1.Enabled = True
+            RemoveHandler timer1.Tick, AddressOf Me.Timer1_Tick
             AddHandler timer1.Tick, AddressOf Me.Timer1_Tick
 
 
@@ -146,8 +147,7 @@ Public Class frmUSB
 
     End Sub
     ''' <summary>
-    ''' The 1000 ms interval sets the sample period. The CPU counter uses French category and
-    ''' counter names, so it resolves only where those names exist.
+    ''' The 1000 ms interval sets the sample period.
     ''' </summary>
     Public Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         CPU_Info = Performance_CPU_Counter.NextValue()
@@ -260,7 +260,7 @@ Public Class frmUSB
                 Network_card_selected = False
                 MsgBox("Aucune carte réseau détecté")
             Else
-                NIC_instances_name = NIC_instances(1)
+                NIC_instances_name = NIC_instances(0)
                 NIC_SELECT_COMBO_BOX.SelectedItem = NIC_instances_name 'Ask to user...
                 Network_NIC_Name()
             End If
