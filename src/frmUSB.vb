@@ -128,6 +128,7 @@ Public Class frmUSB
                     'Volume up
                     timer1.Enabled = False
                     keybd_event(&HAF, &H0, &H0, &H0)
+                    keybd_event(&HAF, &H0, KEYEVENTF_KEYUP, &H0)
                     timer1.Enabled = True
                 End If
             Catch ex As Exception
@@ -138,6 +139,7 @@ Public Class frmUSB
                     'Volume down
                     timer1.Enabled = False
                     keybd_event(&HAE, &H0, &H0, &H0)
+                    keybd_event(&HAE, &H0, KEYEVENTF_KEYUP, &H0)
                     timer1.Enabled = True
                 End If
             Catch ex As Exception
@@ -271,10 +273,11 @@ Public Class frmUSB
     ''' <summary>
     ''' Packet layout: byte 0 is report ID 0, byte 1 is the command slot (ProductID 129 here, where
     ''' other senders put &amp;H80, &amp;H82 or &amp;H84), byte 2 is the byte count, text from byte
-    ''' 3. UTF-8 text must fit 62 bytes or the index runs past the buffer.
+    ''' 3. UTF-8 text past 62 bytes is cut off to fit the buffer.
     ''' </summary>
     Public Sub outputString(ByVal LCD_STRING_OUTPUT As Object)
         bt_string_Text = enc_string_Text.GetBytes(LCD_STRING_OUTPUT)
+        If bt_string_Text.Length > BufferOutSize - 2 Then ReDim Preserve bt_string_Text(BufferOutSize - 3)
         BufferOut(0) = 0        ' 0
         BufferOut(1) = ProductID
         BufferOut(2) = bt_string_Text.Length

@@ -185,6 +185,12 @@ Public Class JobTests
             ClickMessageCheckBox(form)
             Assert.Equal(2, Lcd().Length)
             Assert.StartsWith("D:", LcdRow(1))
+            ' 34 letters in 63 UTF-8 bytes: the report holds 62, the rest is cut off.
+            form.Message_TextBox.Text = "Встреча завтра в девять часов утра"
+            ClickMessageCheckBox(form)
+            Assert.StartsWith("Встреча", Lcd()(0))
+            Assert.Equal("scrolling", Lcd()(2))
+            ClickMessageCheckBox(form)
             Assert.True(WaitFor(Function() LcdRow(0).StartsWith("CPU:")))
 
             ' With no text, a box tells so (closed here by a timer) and the LCD is left alone.
@@ -217,8 +223,8 @@ Public Class JobTests
             Board("button 7")
             Board("button 45")
             Board("button 46")
-            Assert.True(WaitFor(Function() File.Exists(KeysFile) AndAlso File.ReadAllLines(KeysFile).Length = 2))
-            Assert.Equal({"AF 0", "AE 0"}, File.ReadAllLines(KeysFile))
+            Assert.True(WaitFor(Function() File.Exists(KeysFile) AndAlso File.ReadAllLines(KeysFile).Length = 4))
+            Assert.Equal({"AF 0", "AF 2", "AE 0", "AE 2"}, File.ReadAllLines(KeysFile))
         Finally
             form.ExitToolStripMenuItem.PerformClick()
         End Try
