@@ -241,9 +241,9 @@ Public Class frmUSB
         Dim nic_category As New PerformanceCounterCategory("Network Interface")
         NIC_instances = nic_category.GetInstanceNames()
 
-        Dim value2 As Integer
-        For value2 = 0 To NIC_instances.Length - 1
-            NIC_SELECT_COMBO_BOX.Items.Add(NIC_instances(value2))
+        Dim i As Integer
+        For i = 0 To NIC_instances.Length - 1
+            NIC_SELECT_COMBO_BOX.Items.Add(NIC_instances(i))
         Next
 
         Dim value As String
@@ -281,9 +281,9 @@ Public Class frmUSB
         BufferOut(0) = 0        ' 0
         BufferOut(1) = ProductID
         BufferOut(2) = bt_string_Text.Length
-        For v7 As Byte = 0 To bt_string_Text.Length - 1
-            BufferOut(3 + v7) = bt_string_Text(v7)
-        Next v7
+        For i As Byte = 0 To bt_string_Text.Length - 1
+            BufferOut(3 + i) = bt_string_Text(i)
+        Next i
         ' Send the output buffer to the device
         hidWriteEx(VendorID, ProductID, BufferOut(0))
     End Sub
