@@ -35,7 +35,6 @@ Public Class frmUSB
     Private Const KEYEVENTF_KEYUP As Int64 = 2
     Private enc_string_Text As New UTF8Encoding()
     Private bt_string_Text() As Byte
-    Private LCD_STRING_OUTPUT As String
 
 
     ''' <summary>
@@ -310,7 +309,6 @@ Public Class frmUSB
     ''' values match no case and leave the field unchanged.
     ''' </summary>
     Public Sub Write_bandwidht_to_lcd()
-        Dim Download_before_LCD As String = Convert.ToString(Download_kb)
         Move_cursor(2, 1)
         Select Case Download_kb.ToString.Length - 1 ' - 1 parce que on part 0
             Case 0
