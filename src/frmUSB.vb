@@ -270,15 +270,15 @@ Public Class frmUSB
     End Sub
 
     ''' <summary>
-    ''' Packet layout: byte 0 is report ID 0, byte 1 is the command slot (ProductID 129 here, where
-    ''' other senders put &amp;H80, &amp;H82 or &amp;H84), byte 2 is the byte count, text from byte
-    ''' 3. UTF-8 text past 62 bytes is cut off to fit the buffer.
+    ''' Packet layout: byte 0 is report ID 0, byte 1 is the text command &amp;H81 (the others are
+    ''' &amp;H80, &amp;H82 and &amp;H84), byte 2 is the byte count, text from byte 3. UTF-8 text past
+    ''' 62 bytes is cut off to fit the buffer.
     ''' </summary>
     Public Sub outputString(ByVal LCD_STRING_OUTPUT As Object)
         bt_string_Text = enc_string_Text.GetBytes(LCD_STRING_OUTPUT)
         If bt_string_Text.Length > BufferOutSize - 2 Then ReDim Preserve bt_string_Text(BufferOutSize - 3)
         BufferOut(0) = 0        ' 0
-        BufferOut(1) = ProductID
+        BufferOut(1) = &H81
         BufferOut(2) = bt_string_Text.Length
         For i As Byte = 0 To bt_string_Text.Length - 1
             BufferOut(3 + i) = bt_string_Text(i)
