@@ -18,8 +18,8 @@ Public Class frmUSB
 
 
     Private m_performanceCounterCategory As PerformanceCounterCategory
-    Private Network_performanceCounter As PerformanceCounter
-    Private Network_performanceCounter2 As PerformanceCounter
+    Private Download_performanceCounter As PerformanceCounter
+    Private Upload_performanceCounter As PerformanceCounter
     Dim timer1 As New Timer
 
 
@@ -171,8 +171,8 @@ Public Class frmUSB
 
             ' Bytes per second over 1024 gives KB/s, e.g. 51200 gives 50. At 0 the labels keep
             ' their last value.
-            Download_kb = CType(Network_performanceCounter.NextValue.ToString(), Double) / 1024
-            Upload_kb = CType(Network_performanceCounter2.NextValue.ToString(), Double) / 1024
+            Download_kb = CType(Download_performanceCounter.NextValue.ToString(), Double) / 1024
+            Upload_kb = CType(Upload_performanceCounter.NextValue.ToString(), Double) / 1024
 
             If Download_kb > 0 Then
                 Download_kb = Math.Round(Download_kb, 3)
@@ -355,8 +355,8 @@ Public Class frmUSB
         If Not m_performanceCounterCategory.GetInstanceNames().Contains(NIC_instances_name) Then
             Throw New ArgumentException("The specified instance doesn't exists")
         End If
-        Network_performanceCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", NIC_instances_name)
-        Network_performanceCounter2 = New PerformanceCounter("Network Interface", "Bytes Sent/sec", NIC_instances_name)
+        Download_performanceCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", NIC_instances_name)
+        Upload_performanceCounter = New PerformanceCounter("Network Interface", "Bytes Sent/sec", NIC_instances_name)
         Network_card_selected = True
     End Sub
 

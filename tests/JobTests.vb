@@ -165,8 +165,8 @@ Public Class JobTests
         Dim form = StartForm()
         Try
             form.NIC_SELECT_COMBO_BOX.SelectedIndex = LastCard
-            Assert.Equal(Cards(LastCard), CType(Member("Network_performanceCounter").GetValue(form), PerformanceCounter).InstanceName)
-            Assert.Equal(Cards(LastCard), CType(Member("Network_performanceCounter2").GetValue(form), PerformanceCounter).InstanceName)
+            Assert.Equal(Cards(LastCard), CType(Member("Download_performanceCounter").GetValue(form), PerformanceCounter).InstanceName)
+            Assert.Equal(Cards(LastCard), CType(Member("Upload_performanceCounter").GetValue(form), PerformanceCounter).InstanceName)
         Finally
             form.ExitToolStripMenuItem.PerformClick()
         End Try
