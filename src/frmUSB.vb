@@ -204,7 +204,7 @@ Public Class frmUSB
         Me.Show()
         Me.WindowState = FormWindowState.Normal
     End Sub
-    Private Sub ShowFormToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowToolStripMenuItem.Click
+    Private Sub ShowToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowToolStripMenuItem.Click
         Me.Show()
         Me.WindowState = FormWindowState.Normal
 
