@@ -3,10 +3,10 @@ Imports System.Reflection
 Imports LCD_Monitor
 
 ''' <summary>
-''' The jobs of shared/JOBS.md through frmUSB, HIDDLLInterface and the stand-ins of stubs/: board
+''' The program at work through frmUSB, HIDDLLInterface and the stand-ins of stubs/: board
 ''' events go into MCHID_EVENTS, the LCD and the keys come back from MCHID_LCD and USER32_KEYS.
 ''' </summary>
-Public Class JobTests
+Public Class frmUSBTests
     Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "lcdmonitor-tests-" & Process.GetCurrentProcess().Id)
     Private Shared ReadOnly EventsFile As String = Path.Combine(Folder, "events")
     Private Shared ReadOnly LcdFile As String = Path.Combine(Folder, "lcd")
@@ -62,7 +62,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartRestoresTheMessageListsTheCardsAndConnects()
+    Public Sub StartRestoresTheMessageListsTheCardsAndConnects()
         Settings.Custom_message = "Bonjour"
         Settings.Network_card_selected = ""
         Dim form = StartForm()
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_BoardPluggedUnpluggedAndPluggedAgain()
+    Public Sub BoardPluggedUnpluggedAndPluggedAgain()
         Dim form = StartForm()
         Try
             Dim row = LcdRow(1)
@@ -115,7 +115,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_EachSecondShowsCpuRamAndBandwidth()
+    Public Sub EachSecondShowsCpuRamAndBandwidth()
         Dim form = StartForm()
         ' A spinning thread on each processor: the CPU figure rises.
         Dim spinning = True
@@ -161,7 +161,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_ChoosingACardSwitchesTheCounters()
+    Public Sub ChoosingACardSwitchesTheCounters()
         Dim form = StartForm()
         Try
             form.NIC_SELECT_COMBO_BOX.SelectedIndex = LastCard
@@ -173,7 +173,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_CustomMessageStopsTheTickAndScrolls()
+    Public Sub CustomMessageStopsTheTickAndScrolls()
         Dim form = StartForm()
         Try
             form.Message_TextBox.Text = "Bonjour le monde"
@@ -215,7 +215,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_BoardButtonsPressTheVolumeKeys()
+    Public Sub BoardButtonsPressTheVolumeKeys()
         File.Delete(KeysFile)
         Dim form = StartForm()
         Try
@@ -231,7 +231,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_TrayHidesShowsAndExits()
+    Public Sub TrayHidesShowsAndExits()
         ' Minimized (as it starts: Xvfb has no window manager to minimize it), the form hides.
         Dim form = StartForm()
         Assert.True(WaitFor(Function() Not form.Visible))
@@ -248,7 +248,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ClosingSavesTheCardAndMessageForTheNextStart()
+    Public Sub ClosingSavesTheCardAndMessageForTheNextStart()
         Settings.Network_card_selected = ""
         Dim form = StartForm()
         form.NIC_SELECT_COMBO_BOX.SelectedIndex = LastCard
